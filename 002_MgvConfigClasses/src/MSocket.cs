@@ -73,7 +73,11 @@ namespace MgvConfig.Classes
 				{
 					IPEndPoint localEnd = new IPEndPoint(this.localIp, this.groupPort);
 					this.udpSocket = new Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp);
-					this.udpSocket.SetSocketOption(SocketOptionLevel.Udp, SocketOptionName.Debug, 1);
+					try
+					{
+						this.udpSocket.SetSocketOption(SocketOptionLevel.Udp, SocketOptionName.Debug, 1);
+					}
+					catch (SocketException) {} // Windows-only option (UDP_NOCHECKSUM): other platforms lack it
 					this.udpSocket.SetSocketOption(SocketOptionLevel.Socket,SocketOptionName.ReuseAddress, 1);
 					this.udpSocket.SetSocketOption(SocketOptionLevel.IP,SocketOptionName.MulticastTimeToLive, 1); //ttl 1
 					this.udpSocket.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastLoopback, 0); //disable loopback
