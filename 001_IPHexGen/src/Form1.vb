@@ -21,7 +21,7 @@ Public Class Form1
 
     Private Sub txtMGV_IP1_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMGV_IP1.Validating
 
-        If (Len(txtMGV_IP1.Text) = 0 OrElse txtMGV_IP1.Text > 255 OrElse txtMGV_IP1.Text < 0) Then
+        If (Len(txtMGV_IP1.Text) = 0 OrElse txtMGV_IP1.Text Like "*[!0-9]*" OrElse txtMGV_IP1.Text > 255 OrElse txtMGV_IP1.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             ' Cancelling keeps focus in this box until the value passes. Every octet box uses the
             ' same rule.
@@ -31,7 +31,7 @@ Public Class Form1
 
     Private Sub txtMGV_IP2_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMGV_IP2.Validating
 
-        If (Len(txtMGV_IP2.Text) = 0 OrElse txtMGV_IP2.Text > 255 OrElse txtMGV_IP2.Text < 0) Then
+        If (Len(txtMGV_IP2.Text) = 0 OrElse txtMGV_IP2.Text Like "*[!0-9]*" OrElse txtMGV_IP2.Text > 255 OrElse txtMGV_IP2.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -39,7 +39,7 @@ Public Class Form1
 
     Private Sub txtMGV_IP3_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMGV_IP3.Validating
 
-        If (Len(txtMGV_IP3.Text) = 0 OrElse txtMGV_IP3.Text > 255 OrElse txtMGV_IP3.Text < 0) Then
+        If (Len(txtMGV_IP3.Text) = 0 OrElse txtMGV_IP3.Text Like "*[!0-9]*" OrElse txtMGV_IP3.Text > 255 OrElse txtMGV_IP3.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -47,7 +47,7 @@ Public Class Form1
 
     Private Sub txtMGV_IP4_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMGV_IP4.Validating
 
-        If (Len(txtMGV_IP4.Text) = 0 OrElse txtMGV_IP4.Text > 255 OrElse txtMGV_IP4.Text < 0) Then
+        If (Len(txtMGV_IP4.Text) = 0 OrElse txtMGV_IP4.Text Like "*[!0-9]*" OrElse txtMGV_IP4.Text > 255 OrElse txtMGV_IP4.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -55,7 +55,7 @@ Public Class Form1
 
     Private Sub txtSNM1_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtSNM1.Validating
 
-        If (Len(txtSNM1.Text) = 0 OrElse txtSNM1.Text > 255 OrElse txtSNM1.Text < 0) Then
+        If (Len(txtSNM1.Text) = 0 OrElse txtSNM1.Text Like "*[!0-9]*" OrElse txtSNM1.Text > 255 OrElse txtSNM1.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -63,7 +63,7 @@ Public Class Form1
 
     Private Sub txtSNM2_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtSNM2.Validating
 
-        If (Len(txtSNM2.Text) = 0 OrElse txtSNM2.Text > 255 OrElse txtSNM2.Text < 0) Then
+        If (Len(txtSNM2.Text) = 0 OrElse txtSNM2.Text Like "*[!0-9]*" OrElse txtSNM2.Text > 255 OrElse txtSNM2.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -71,7 +71,7 @@ Public Class Form1
 
     Private Sub txtSNM3_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtSNM3.Validating
 
-        If (Len(txtSNM3.Text) = 0 OrElse txtSNM3.Text > 255 OrElse txtSNM3.Text < 0) Then
+        If (Len(txtSNM3.Text) = 0 OrElse txtSNM3.Text Like "*[!0-9]*" OrElse txtSNM3.Text > 255 OrElse txtSNM3.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -79,7 +79,7 @@ Public Class Form1
 
     Private Sub txtSNM4_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtSNM4.Validating
 
-        If (Len(txtSNM4.Text) = 0 OrElse txtSNM4.Text > 255 OrElse txtSNM4.Text < 0) Then
+        If (Len(txtSNM4.Text) = 0 OrElse txtSNM4.Text Like "*[!0-9]*" OrElse txtSNM4.Text > 255 OrElse txtSNM4.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -87,7 +87,7 @@ Public Class Form1
 
     Private Sub txtROU_IP1_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtROU_IP1.Validating
 
-        If (Len(txtROU_IP1.Text) = 0 OrElse txtROU_IP1.Text > 255 OrElse txtROU_IP1.Text < 0) Then
+        If (Len(txtROU_IP1.Text) = 0 OrElse txtROU_IP1.Text Like "*[!0-9]*" OrElse txtROU_IP1.Text > 255 OrElse txtROU_IP1.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -95,7 +95,7 @@ Public Class Form1
 
     Private Sub txtROU_IP2_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtROU_IP2.Validating
 
-        If (Len(txtROU_IP2.Text) = 0 OrElse txtROU_IP2.Text > 255 OrElse txtROU_IP2.Text < 0) Then
+        If (Len(txtROU_IP2.Text) = 0 OrElse txtROU_IP2.Text Like "*[!0-9]*" OrElse txtROU_IP2.Text > 255 OrElse txtROU_IP2.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -103,7 +103,7 @@ Public Class Form1
 
     Private Sub txtROU_IP3_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtROU_IP3.Validating
 
-        If (Len(txtROU_IP3.Text) = 0 OrElse txtROU_IP3.Text > 255 OrElse txtROU_IP3.Text < 0) Then
+        If (Len(txtROU_IP3.Text) = 0 OrElse txtROU_IP3.Text Like "*[!0-9]*" OrElse txtROU_IP3.Text > 255 OrElse txtROU_IP3.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If
@@ -111,7 +111,7 @@ Public Class Form1
 
     Private Sub txtROU_IP4_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtROU_IP4.Validating
 
-        If (Len(txtROU_IP4.Text) = 0 OrElse txtROU_IP4.Text > 255 OrElse txtROU_IP4.Text < 0) Then
+        If (Len(txtROU_IP4.Text) = 0 OrElse txtROU_IP4.Text Like "*[!0-9]*" OrElse txtROU_IP4.Text > 255 OrElse txtROU_IP4.Text < 0) Then
             MsgBox("Enter a value between 0 and 255", vbCritical)
             e.Cancel = True
         End If

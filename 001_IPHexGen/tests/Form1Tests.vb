@@ -75,7 +75,7 @@ Public Class Form1Tests
         Dim button = form.Controls("Button1")
         For Each name In Boxes
             Dim box = form.Controls(name)
-            For Each value In {"", "256", "-1", "0", "255"}
+            For Each value In {"", "a", "256", "-1", "0", "255"}
                 form.ActiveControl = box
                 box.Text = value
                 Dim seen = Answer(Sub() form.ActiveControl = button, Nothing, True)

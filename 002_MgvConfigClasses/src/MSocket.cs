@@ -63,7 +63,7 @@ namespace MgvConfig.Classes
 
 		/// <summary>
 		/// Lazily creates the socket and its listener thread on first use; later calls reuse them,
-		/// and a failed setup leaves udpSocket null so the next call retries.
+		/// and a failed setup closes the socket and leaves udpSocket null so the next call retries.
 		/// </summary>
 		private Socket Open()
 		{
@@ -88,12 +88,13 @@ namespace MgvConfig.Classes
 					this.udpSocket.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.AddMembership, opt);
 
 					listenThread = new Thread(Run);
-					listenThread.Start();
+					listenThread.Start(this.udpSocket);
 
 					System.Console.WriteLine("Started reader on {0}",localEnd.ToString());
 				}
 				catch
 				{
+					this.udpSocket?.Close();
 					this.udpSocket = null;
 					throw;
 				}
@@ -120,18 +121,20 @@ namespace MgvConfig.Classes
 			this.udpSocket = null;
 		}
 
-		private void Run()
+		private void Run(object listenSocket)
 		{
 			// 18 bytes is a full reply; a shorter datagram still fills bytes 0-15 but leaves
 			// version and hardware fields from earlier data, so they are only read when datalen is
 			// 18.
 			byte[] data = new byte[18];
 			int datalen = 0;
+			Socket socket = (Socket)listenSocket;
+			while (true) // the listener ends only when the socket is closed
 			try
 			{
 				while (true)
 				{ 
-					datalen = udpSocket.Receive(data);
+					datalen = socket.Receive(data);
 					if (data[0] == 0x71) //msg type
 					{
 						string ip = String.Format("{0:d}.{1:d}.{2:d}.{3:d}",data[2],data[3],data[4],data[5]);
@@ -166,9 +169,13 @@ namespace MgvConfig.Classes
 					}
 				}
 			}
+			catch(ObjectDisposedException)
+			{
+				return; // the socket is closed
+			}
 			catch(Exception)
 			{
-				//ignore Exceptions after shutdown
+				// A failed receive or a throwing handler loses only that datagram.
 			}
 		}
 		

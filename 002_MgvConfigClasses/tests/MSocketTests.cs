@@ -116,6 +116,8 @@ namespace MgvConfig.Classes.Tests
 		public void Only_an_18_byte_announcement_sets_firmware_and_hardware_and_other_types_raise_nothing()
 		{
 			IPEndPoint requester = Discover();
+			// A handler that throws loses the listener nothing.
+			msocket.MgvInfoReceived += (ip, mgv) => { throw new InvalidOperationException(); };
 			device.Send(Announcement(18, 1, 0x23), 18, requester);
 			byte[] other = Announcement(18, 2, 0x23);
 			other[0] = 0x70;
