@@ -2,8 +2,6 @@ using System;
 using System.Net;
 using System.Net.Sockets;
 using System.Threading;
-using MgvConfig;
-using MgvConfig.Classes;
 
 namespace MgvConfig.Classes
 {
@@ -32,11 +30,10 @@ namespace MgvConfig.Classes
 				do
 				{
 					comparand = handler;
-					MgvInfoReceivedHandler value2 = (MgvInfoReceivedHandler)Delegate.Combine((Delegate)comparand, (Delegate)value);
 					// Lock-free subscribe: retries until no other thread swapped the delegate
 					// between read and exchange, so concurrent add and remove never lose a
 					// handler.
-					handler = Interlocked.CompareExchange<MgvInfoReceivedHandler>(ref MgvInfoReceivedEvent, value2, comparand);
+					handler = Interlocked.CompareExchange(ref MgvInfoReceivedEvent, (MgvInfoReceivedHandler)Delegate.Combine(comparand, value), comparand);
 				}
 				while (handler != comparand);
 			}
@@ -47,8 +44,7 @@ namespace MgvConfig.Classes
 				do
 				{
 					comparand = handler;
-					MgvInfoReceivedHandler value2 = (MgvInfoReceivedHandler)Delegate.Remove((Delegate)comparand, (Delegate)value);
-					handler = Interlocked.CompareExchange<MgvInfoReceivedHandler>(ref MgvInfoReceivedEvent, value2, comparand);
+					handler = Interlocked.CompareExchange(ref MgvInfoReceivedEvent, (MgvInfoReceivedHandler)Delegate.Remove(comparand, value), comparand);
 				}
 				while (handler != comparand);
 			}
@@ -152,7 +148,7 @@ namespace MgvConfig.Classes
 								HwRev = data[17];
 							}
 								
-							MgvConfig.Classes.Mgv101 mgvdata = new MgvConfig.Classes.Mgv101
+							Mgv101 mgvdata = new Mgv101
 							{ 
 									Id = data[1],
 									Ip = IPAddress.Parse(ip),
@@ -187,8 +183,7 @@ namespace MgvConfig.Classes
 			Open();
 			
 			IPEndPoint groupEP = new IPEndPoint(groupIp, groupPort);
-			EndPoint remoteEp = groupEP;
-			this.udpSocket.SendTo(msg, length, SocketFlags.None, remoteEp);
+			this.udpSocket.SendTo(msg, length, SocketFlags.None, groupEP);
 		}
 		
 	}
