@@ -123,9 +123,9 @@ Public Class Form1
         Dim SaveFileDialog1 As FileDialog = New SaveFileDialog
         Dim myHexString As String
 
-        myHexString = "10000000" + ZF(Hex(txtMGV_IP1.Text), 2) + ZF(Hex(txtMGV_IP2.Text), 2) + ZF(Hex(txtMGV_IP3.Text), 2) + ZF(Hex(txtMGV_IP4.Text), 2) + _
-                         ZF(Hex(txtSNM1.Text), 2) + ZF(Hex(txtSNM2.Text), 2) + ZF(Hex(txtSNM3.Text), 2) + ZF(Hex(txtSNM4.Text), 2) + _
-                         ZF(Hex(txtROU_IP1.Text), 2) + ZF(Hex(txtROU_IP2.Text), 2) + ZF(Hex(txtROU_IP3.Text), 2) + ZF(Hex(txtROU_IP4.Text), 2)
+        myHexString = "10000000" + ZeroFill(Hex(txtMGV_IP1.Text), 2) + ZeroFill(Hex(txtMGV_IP2.Text), 2) + ZeroFill(Hex(txtMGV_IP3.Text), 2) + ZeroFill(Hex(txtMGV_IP4.Text), 2) + _
+                         ZeroFill(Hex(txtSNM1.Text), 2) + ZeroFill(Hex(txtSNM2.Text), 2) + ZeroFill(Hex(txtSNM3.Text), 2) + ZeroFill(Hex(txtSNM4.Text), 2) + _
+                         ZeroFill(Hex(txtROU_IP1.Text), 2) + ZeroFill(Hex(txtROU_IP2.Text), 2) + ZeroFill(Hex(txtROU_IP3.Text), 2) + ZeroFill(Hex(txtROU_IP4.Text), 2)
 
         ' Four FF bytes bring the data to the 16 bytes the count field declares. Adding or
         ' removing bytes means changing "10" to match.
@@ -153,17 +153,14 @@ Public Class Form1
 
     End Sub
 
-    Private Function ZF(ByVal myStr As String, ByVal myLen As Integer) As String
-        Dim tmp As String
+    Private Function ZeroFill(ByVal myStr As String, ByVal myLen As Integer) As String
         If (Len(myStr) < myLen) Then
             ' Left-pads with zeros, so Hex(5) = "5" becomes "05". Strings already at or over myLen
             ' are returned unchanged.
-            tmp = Replace(Space(myLen - Len(myStr)) + myStr, " ", "0")
+            ZeroFill = Replace(Space(myLen - Len(myStr)) + myStr, " ", "0")
         Else
-            tmp = myStr
+            ZeroFill = myStr
         End If
-
-        ZF = tmp
 
     End Function
     ''' <summary>
@@ -181,7 +178,7 @@ Public Class Form1
 
         ' Two's complement of the byte sum, so the record's bytes plus this value total 0 mod 256.
         ' A sum of 0x23 gives 256 - 35 = 221, written "DD". A sum of 0 gives "00".
-        CalcChecksum = ZF(Hex((256 - k) And &HFF), 2)
+        CalcChecksum = ZeroFill(Hex((256 - k) And &HFF), 2)
 
     End Function
 
